@@ -1,0 +1,142 @@
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Media.Animation
+Imports System.Windows.Threading
+
+
+Partial Public Class frmOptions
+    Inherits Window
+
+    Private ApplyChanges As Boolean = False
+    Private frmTheGeekClock As MainWindow
+    Private InitialOptions As modTheGeekClock.TheGeekClockOptions
+    Private InitialWindowOptions As modTheGeekClock.GeneralOptions
+    Private OptionsChanged As Boolean = False
+    Private Ready As Boolean = False
+    Private TotalActiveFields As Integer
+    Private Updating As Boolean = False
+
+    Friend WithEvents tabOptions As TabControl
+    Friend WithEvents cboTime As ComboBox
+    Friend WithEvents txtBitStrokeInverseThickness As TextBox
+    Friend WithEvents txtIconFillThickness As TextBox
+    Friend WithEvents txtIconStrokeThickness As TextBox
+    Friend WithEvents stpWarning As StackPanel
+    Friend WithEvents chkIconTimestamp As CheckBox
+    Friend WithEvents chkNotificationAreaIcon As CheckBox
+    Friend WithEvents chkAlwaysOnTop As CheckBox
+    Friend WithEvents chkYear As CheckBox
+    Friend WithEvents chkMonth As CheckBox
+    Friend WithEvents cmdMinuteUp As Button
+    Friend WithEvents cmdMinuteDown As Button
+    Friend WithEvents cmdSecondUp As Button
+    Friend WithEvents cmdSecondDown As Button
+    Friend WithEvents cmdFractionUp As Button
+    Friend WithEvents cmdFractionDown As Button
+    Friend WithEvents cmdWeekUp As Button
+    Friend WithEvents cmdWeekDown As Button
+    Friend WithEvents cmdDayOfWeekUp As Button
+    Friend WithEvents cmdDayOfWeekDown As Button
+    Friend WithEvents cmdDayOfYearUp As Button
+    Friend WithEvents cmdDayOfYearDown As Button
+    Friend WithEvents cmdAll As Button
+    Friend WithEvents cmdStd As Button
+    Friend WithEvents cmdOrder As Button
+    Friend WithEvents lblColourYear As Label
+    Friend WithEvents lblColourMonth As Label
+    Friend WithEvents lblColourDay As Label
+    Friend WithEvents lblColourHour As Label
+    Friend WithEvents lblColourHourAMPM As Label
+    Friend WithEvents lblColourMinute As Label
+    Friend WithEvents lblColourSecond As Label
+    Friend WithEvents lblColourFraction As Label
+    Friend WithEvents lblColourWeek As Label
+    Friend WithEvents lblColourDayOfWeek As Label
+    Friend WithEvents lblColourDayOfYear As Label
+    Friend WithEvents lblZeroBit As Label
+    Friend WithEvents wcpYearFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpMonthFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpDayFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpHourFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpHourAMPMFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpMinuteFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpSecondFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpFractionFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpWeekFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpDayOfWeekFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpDayOfYearFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpUnusedFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpZeroFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpBackground As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpYearStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpMonthStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpDayStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpHourStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpHourAMPMStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpMinuteStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpSecondStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpFractionStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpWeekStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpDayOfWeekStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpDayOfYearStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpUnusedStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents chkUseBorderAsZero As CheckBox
+    Friend WithEvents cmdHLSColours As Button
+    Friend WithEvents wcpHLSBaseFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpHLSBaseStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents chkHLSAlternate As CheckBox
+    Friend WithEvents chkHLSReverse As CheckBox
+    Friend WithEvents chkHLSActiveOnly As CheckBox
+    Friend WithEvents cmdMonoColours As Button
+    Friend WithEvents wcpMonoBaseFill As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents wcpMonoBaseStroke As Xceed.Wpf.Toolkit.ColorPicker
+    Friend WithEvents chkMonoAlternate As CheckBox
+    Friend WithEvents chkMonoReverse As CheckBox
+    Friend WithEvents chkMonoActiveOnly As CheckBox
+    Friend WithEvents cmdDefaultColours As Button
+    Friend WithEvents cmdOK As Button
+    Friend WithEvents cmdCancel As Button
+
+    ''' <summary>
+    ''' Builds the controls defined in the XAML and links the named fields above to them. Nothing on
+    ''' the form can be read or set until this has run.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+    End Sub
+
+    ''' <summary>
+    ''' Shifts the hue of a fill/stroke pair by the same amount so the two keep their hue gap.
+    ''' Element 0 of each array is the hue in degrees, and it is changed in the caller's array.
+    ''' </summary>
+    Private Sub AddH(ByRef Fill() As Double, ByRef Stroke() As Double, ByVal DeltaH As Double)
+        Fill(0) += DeltaH
+        ' Wraps back into 0-360 by a single subtraction, e.g. 350 + 30 = 380 becomes 20. This only
+        ' holds while DeltaH is at most 360. A result of exactly 360 is left as is.
+        If Fill(0) > 360 Then Fill(0) -= 360
+
+        Stroke(0) += DeltaH
+        If Stroke(0) > 360 Then Stroke(0) -= 360
+    End Sub
+
+    ''' <summary>
+    ''' Steps a lightness value in the range 0 to 1, wrapping around instead of clamping. The result
+    ''' is kept off the near-black and near-white ends.
+    ''' </summary>
+    Private Function AddL(ByVal L As Double, ByVal DeltaL As Double) As Double
+        L += DeltaL
+        ' One wrap each way is enough only while the size of DeltaL is at most 1.
+        If L < 0 Then L += 1
+        If L > 1 Then L -= 1
+        ' A result within 0.01 of either end gets one more step. For example, L = 0.9 with DeltaL
+        ' = 0.1 lands on 1.0, steps to 1.1 and wraps to 0.1. With L = 0.05 and DeltaL = -0.05 it
+        ' lands on 0, steps to -0.05 and wraps to 0.95.
+        If L <= 0.01 Or L > 0.99 Then L += DeltaL
+        ' The extra step can leave the range again, so it is wrapped a second time. No third check
+        ' is made, so a large DeltaL could still end near 0 or 1.
+        If L < 0 Then L += 1
+        If L > 1 Then L -= 1
+        Return L
+    End Function
+
+End Class
