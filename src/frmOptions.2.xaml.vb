@@ -309,6 +309,9 @@ Partial Public Class frmOptions
         ' first.
         If Not ApplyChanges Then
             Options = InitialOptions
+            ' The icon buffer may have been sized for thicknesses typed meanwhile, so it is sized
+            ' again for the restored ones, as LoadINI does.
+            ReDim frmTheGeekClock.IconData(256 * (Options.IconFillThickness + 2 * Options.IconStrokeThickness) * (Options.IconFillThickness + 2 * Options.IconStrokeThickness) - 1)
             WindowOptions = InitialWindowOptions
             Tray.Visible = InitialWindowOptions.NotificationAreaIcon
             frmTheGeekClock.Topmost = InitialWindowOptions.AlwaysOnTop
