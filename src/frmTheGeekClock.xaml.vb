@@ -1393,6 +1393,7 @@ Partial Public Class MainWindow
         For i = FFBit To 63
             Bit(i).Fill = New SolidColorBrush(Color.FromRgb(192, 192, 192))
             Bit(i).Stroke = New SolidColorBrush(Color.FromRgb(192, 192, 192))
+            UpdateIconData(i, Color.FromRgb(192, 192, 192), Color.FromRgb(192, 192, 192))
             ' Pads the legend to at least 64 characters, so cmdCopy can always cut it into eight
             ' rows of eight.
             BitMapLegend &= "U"
