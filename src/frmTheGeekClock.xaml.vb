@@ -1273,6 +1273,7 @@ Partial Public Class MainWindow
                 IPmod = Format(T, "yyyy-MM-ddTHH.mm.ss.fffzzz")
             End If
             If IPmod.EndsWith("00") Then IPmod = Strings.Left(IPmod, Len(IPmod) - 3)
+            IPmod = IPmod.Replace(":", ".")
             ' IconPath always ends in ".png", since ContentRendered adds it, so the last four
             ' characters are dropped and the timestamp is inserted before the extension.
             IPmod = Strings.Left(IconPath, Len(IconPath) - 4) & " [" & IPmod & "].png"
@@ -1428,9 +1429,11 @@ Partial Public Class MainWindow
                 Else
                     Pst = Format(T, "yyyy-MM-ddTHH.mm.ss.fffzzz")
                 End If
-                ' Drops ":00" from a whole-hour offset, so "+02:00" becomes "+02". In UTC mode the
-                ' text ends in "Z" and is kept.
+                ' Drops ":00" from a whole-hour offset, so "+02:00" becomes "+02", and turns the
+                ' colon of any other offset into a dot, so "+05:30" becomes "+05.30". In UTC mode
+                ' the text ends in "Z" and is kept.
                 If Pst.EndsWith("00") Then Pst = Strings.Left(Pst, Len(Pst) - 3)
+                Pst = Pst.Replace(":", ".")
                 cmdSaveIcon.ToolTip = "In """ & Strings.Left(IconPath, Len(IconPath) - 4) & " [" & Pst & "].png"""
             Else
                 cmdSaveIcon.ToolTip = "In """ & IconPath & """"
