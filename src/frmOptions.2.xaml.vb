@@ -323,6 +323,8 @@ Partial Public Class frmOptions
             WindowOptions.MainWindowHeight = frmTheGeekClock.Height
             WindowOptions.MainWindowLeft = frmTheGeekClock.Left
             WindowOptions.MainWindowTop = frmTheGeekClock.Top
+            ' Redraws the cell strokes with the restored BitStrokeInverseThickness.
+            frmTheGeekClock.MainWindow_SizeChanged(Me, Nothing)
         End If
         ' The options button is re-enabled whether or not the changes were applied.
         frmTheGeekClock.cmdOptions.IsEnabled = True
