@@ -10,6 +10,7 @@ Partial Public Class frmOptions
     ''' </summary>
     Private Sub cmdAll_Click(sender As Object, e As RoutedEventArgs) Handles cmdAll.Click
         Updating = True
+        chkYear.IsChecked = True
         cboYearBits.SelectedIndex = 4
         chkYearSnap.IsChecked = False
         chkMonth.IsChecked = True
@@ -202,6 +203,7 @@ Partial Public Class frmOptions
         If cboYearBits.SelectedIndex <> 4 Then EnableNotAll = True 'not all years selected
         ' cmdAll stays enabled while any control differs from the All preset: year index 4, every
         ' field on, no snaps, and 64 fraction steps.
+        If chkYear.IsChecked = False Then EnableNotAll = True 'not year
         If chkYearSnap.IsChecked Then EnableNotAll = True 'year snap
         If chkMonth.IsChecked = False Then EnableNotAll = True 'not month
         If chkMonthSnap.IsChecked Then EnableNotAll = True 'month snap
@@ -232,6 +234,7 @@ Partial Public Class frmOptions
         ' EnableNotAll is reassigned above rather than carried over, so the Standard check starts
         ' fresh: year index 6, the main fields snapped, 100 fraction steps, and week, day of week
         ' and day of year off.
+        If chkYear.IsChecked = False Then EnableNotAll = True
         If chkYearSnap.IsChecked = False Then EnableNotAll = True
         If chkMonth.IsChecked = False Then EnableNotAll = True
         If chkMonthSnap.IsChecked = False Then EnableNotAll = True
@@ -344,6 +347,7 @@ Partial Public Class frmOptions
     Private Sub cmdStd_Click(sender As Object, e As RoutedEventArgs) Handles cmdStd.Click
         Updating = True
         ' Index 6 maps to 16 year bits in chkBits_Changed.
+        chkYear.IsChecked = True
         cboYearBits.SelectedIndex = 6
         chkYearSnap.IsChecked = True
         chkMonth.IsChecked = True
