@@ -369,13 +369,17 @@ Partial Public Class MainWindow
     ''' Reads the file strictly by position: each ReadLine must hold the next expected key, in
     ''' exactly the order SaveINI writes them. A missing or extra line shifts every later line, and
     ''' each shifted key then falls back to its default. Any change of key or order must be made
-    ''' here and in SaveINI together. A short file reaches a line that is Nothing; the Catch then
-    ''' keeps whatever was read so far, and the file is rewritten.
+    ''' here and in SaveINI together. Every path starts from the defaults. A short file reaches a
+    ''' line that is Nothing; the Catch then keeps whatever was read so far, with the defaults for
+    ''' the rest, and the file is rewritten.
     ''' </summary>
     Private Sub LoadINI()
         'Load the program options from an INI file
         Dim INIok As Boolean = True 'If true, then the loading was successful
         Dim f As System.IO.StreamReader = Nothing
+        ' Options not read from the file, because it is missing or ends early, keep these.
+        Options = DefaultOptions
+        WindowOptions = DefaultWindowOptions
         Try 'Try to read the INI file
             If System.IO.File.Exists(HomePath & My.Application.Info.ProductName & ".ini") Then 'The INI file exists, then we try to load its data
                 f = New System.IO.StreamReader(HomePath & My.Application.Info.ProductName & ".ini")
@@ -410,8 +414,7 @@ Partial Public Class MainWindow
                         WindowOptions.MainWindowState = Windows.WindowState.Minimized
                     Case "Normal"
                         WindowOptions.MainWindowState = Windows.WindowState.Normal
-                    ' An unknown state leaves WindowOptions.MainWindowState as it was before the
-                    ' load.
+                    ' An unknown state leaves WindowOptions.MainWindowState at its default.
                     Case Else
                         INIok = False
                 End Select
@@ -512,17 +515,11 @@ Partial Public Class MainWindow
                 ' side of one icon cell, never exceeds 512.
                 Options.IconStrokeThickness = CInt(IniData(f.ReadLine, "IconStrokeThickness=", DefaultOptions.IconStrokeThickness, INIok, 0, (512 - Options.IconFillThickness) \ 2))
                 f.Close()
-                ' Runs after the file is closed. A broken order resets all ten positions to their
-                ' defaults as a side effect.
-                INIok = INIok And CheckPositions() <> ""
             Else 'The INI file does not exist, we are using the default values
                 INIok = False
 
                 ' Reached only when there is no file. INIok = False makes the end of the method
                 ' write a fresh one.
-                Options = DefaultOptions
-                WindowOptions = DefaultWindowOptions
-
                 Me.Topmost = WindowOptions.AlwaysOnTop
                 Me.Background = New SolidColorBrush(WindowOptions.BackgroundColour)
                 Me.WindowState = DefaultWindowOptions.MainWindowState
@@ -535,6 +532,9 @@ Partial Public Class MainWindow
             INIok = False
             If f IsNot Nothing Then f.Close()
         End Try
+        ' Runs on every path, so a file that ends between two position lines still gets a valid
+        ' order. A broken order resets all ten positions to their defaults as a side effect.
+        INIok = INIok And CheckPositions() <> ""
         ' Any problem, from a missing file to a single bad line, beeps once and rewrites the whole
         ' file from the values now in memory, so the next start reads a complete file.
         If Not INIok Then
