@@ -148,11 +148,13 @@ Partial Public Class frmOptions
         Options.DayOfWeek = chkDayOfWeek.IsChecked
         Options.DayOfYear = chkDayOfYear.IsChecked
 
-        ' An empty box leaves Options.Fraction unchanged. Val reads only the leading number, so
-        ' text with no number gives 0, and the field then counts as inactive.
-        If txtFraction.Text <> "" Then
+        ' An empty box leaves Options.Fraction unchanged while the field is checked; unchecking
+        ' it always stores 0. Val reads only the leading number, so text with no number gives 0,
+        ' and the field then counts as inactive. The number is held to 0..65536 before CInt, so
+        ' a long one can't overflow.
+        If txtFraction.Text <> "" Or chkFraction.IsChecked = False Then
             If chkFraction.IsChecked Then
-                Options.Fraction = CInt(Val(txtFraction.Text))
+                Options.Fraction = CInt(Math.Min(Math.Max(Val(txtFraction.Text), 0), 65536))
             Else
                 Options.Fraction = 0
             End If
@@ -218,7 +220,7 @@ Partial Public Class frmOptions
         If chkFraction.IsChecked = False Then EnableNotAll = True 'not fraction
         ' The fraction must be exactly 64 here. Text that is empty or has no number reads as 0,
         ' which also enables the button.
-        If CInt(Val(txtFraction.Text)) <> 64 Then EnableNotAll = True 'fraction bits wrong
+        If Math.Round(Val(txtFraction.Text)) <> 64 Then EnableNotAll = True 'fraction bits wrong
         If chkFractionSnap.IsChecked Then EnableNotAll = True 'fraction snap
         If chkWeek.IsChecked = False Then EnableNotAll = True 'not week
         If chkWeekSnap.IsChecked Then EnableNotAll = True 'week snap
@@ -247,7 +249,7 @@ Partial Public Class frmOptions
         If chkSecond.IsChecked = False Then EnableNotAll = True
         If chkSecondSnap.IsChecked = False Then EnableNotAll = True
         If chkFraction.IsChecked = False Then EnableNotAll = True
-        If CInt(Val(txtFraction.Text)) <> 100 Then EnableNotAll = True
+        If Math.Round(Val(txtFraction.Text)) <> 100 Then EnableNotAll = True
         If chkFractionSnap.IsChecked = False Then EnableNotAll = True
         If chkWeek.IsChecked = True Then EnableNotAll = True
         If chkWeekSnap.IsChecked = True Then EnableNotAll = True
