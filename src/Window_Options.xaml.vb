@@ -50,10 +50,11 @@ Partial Public Class frmOptions
 
     Private Sub txtFraction_LostFocus(sender As Object, e As RoutedEventArgs) Handles txtFraction.LostFocus
 
-        Dim s As Integer = 0
+        Dim s As Double = 0
 
         ' Int truncates, and the result is held to 2 to 65536, the same range the TextChanged
-        ' handler enforces.
+        ' handler enforces. s is a Double, so a number past the Integer range is clamped, not an
+        ' overflow.
         s = Int(Val(txtFraction.Text))
         If s < 2 Then s = 2
         If s > 65536 Then s = 65536
@@ -64,7 +65,7 @@ Partial Public Class frmOptions
 
     Private Sub txtFraction_TextChanged(sender As Object, e As TextChangedEventArgs) Handles txtFraction.TextChanged
 
-        Dim s As Integer = 0
+        Dim s As Double = 0
 
         s = Int(Val(txtFraction.Text))
         ' An empty box or a window still loading applies nothing. Otherwise clearing the text
@@ -90,10 +91,10 @@ Partial Public Class frmOptions
 
     Private Sub txtIconFillThickness_LostFocus(sender As Object, e As RoutedEventArgs) Handles txtIconFillThickness.LostFocus
 
-        Dim fillThickness As Integer = 0
+        Dim fillThickness As Double = 0
 
-        ' The Double from Val is rounded to a whole number on assignment to Integer.
-        fillThickness = Val(txtIconFillThickness.Text)
+        ' The Double from Val is rounded to a whole number, and stays a Double until it is clamped.
+        fillThickness = Math.Round(Val(txtIconFillThickness.Text))
         If fillThickness < 1 Then
             fillThickness = 1
         End If
@@ -109,9 +110,9 @@ Partial Public Class frmOptions
 
     Private Sub txtIconStrokeThickness_LostFocus(sender As Object, e As RoutedEventArgs) Handles txtIconStrokeThickness.LostFocus
 
-        Dim strokeThickness As Integer = 0
+        Dim strokeThickness As Double = 0
 
-        strokeThickness = Val(txtIconStrokeThickness.Text)
+        strokeThickness = Math.Round(Val(txtIconStrokeThickness.Text))
         If strokeThickness < 0 Then
             strokeThickness = 0
         End If
@@ -138,8 +139,8 @@ Partial Public Class frmOptions
     Private Sub txtOptions_TextChanged(sender As Object, e As TextChangedEventArgs) Handles txtBitStrokeInverseThickness.TextChanged, txtIconFillThickness.TextChanged,
                                                                                             txtIconStrokeThickness.TextChanged
 
-        Dim tempIFT As Integer
-        Dim tempIST As Integer
+        Dim tempIFT As Double
+        Dim tempIST As Double
         Dim savedWindowOptionsChanged As Boolean = frmTheGeekClock.WindowOptionsChanged
 
         ' Any edit marks the options as changed, even if the value is rejected below.
@@ -155,8 +156,8 @@ Partial Public Class frmOptions
         End If
 
         If Not txtIconFillThickness.Text = "" And Not txtIconStrokeThickness.Text = "" Then
-            tempIFT = Val(txtIconFillThickness.Text)
-            tempIST = Val(txtIconStrokeThickness.Text)
+            tempIFT = Math.Round(Val(txtIconFillThickness.Text))
+            tempIST = Math.Round(Val(txtIconStrokeThickness.Text))
             ' Each value is stored only when the pair together fits 512. Half-typed or
             ' out-of-range entries leave the previous Options value in place until LostFocus
             ' clamps the text.
