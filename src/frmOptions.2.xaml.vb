@@ -465,6 +465,9 @@ Partial Public Class frmOptions
         ' 42 ms is roughly 24 ticks per second.
         tmrOptions.Interval = New TimeSpan(0, 0, 0, 0, 42)
         tmrOptions.Start()
+        ' The timer is held only here, so it is stopped when the window closes; else it would go
+        ' on ticking for a closed window, one more for each time Options is opened.
+        AddHandler Closed, Sub() tmrOptions.Stop()
 
     End Sub
 
