@@ -1440,9 +1440,13 @@ Partial Public Class MainWindow
             End If
 
             If WindowOptions.NotificationAreaIcon Then
-                ' Rebuilt from LegacyIconData, which UpdateBits has just updated for this value.
+                ' Rebuilt from LegacyIconData, which UpdateBits has just updated for this value. The
+                ' icon and image they replace are disposed, so their native handles don't pile up.
+                Dim OldIcon As System.Drawing.Icon = Tray.Icon, OldImage As System.Drawing.Image = mnuTraySaveIcon.Image
                 Tray.Icon = New System.Drawing.Icon(New IO.MemoryStream(LegacyIconData))
                 mnuTraySaveIcon.Image = Tray.Icon.ToBitmap()
+                OldIcon.Dispose()
+                OldImage.Dispose()
                 mnuTraySaveIcon.ToolTipText = cmdSaveIcon.ToolTip.ToString
             End If
         End If
