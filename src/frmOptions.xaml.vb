@@ -2,6 +2,9 @@ Imports System.Windows
 Imports System.Windows.Controls
 Imports System.Windows.Media.Animation
 Imports System.Windows.Threading
+Imports Xceed.Wpf.Toolkit
+Imports Microsoft.Win32
+Imports System
 
 
 Partial Public Class frmOptions

@@ -1,6 +1,0 @@
-Imports Xceed.Wpf.Toolkit
-
-Partial Public Class frmOptions
-    Inherits System.Windows.Window
-
-End Class
