@@ -265,7 +265,7 @@ Partial Public Class frmOptions
 
     End Sub
 
-    Private Sub wcpDayOfWeekFill_SekectedColorChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of System.Nullable(Of System.Windows.Media.Color))) Handles wcpDayOfWeekFill.SelectedColorChanged
+    Private Sub wcpDayOfWeekFill_SelectedColorChanged(sender As Object, e As RoutedPropertyChangedEventArgs(Of System.Nullable(Of System.Windows.Media.Color))) Handles wcpDayOfWeekFill.SelectedColorChanged
 
         Options.DayOfWeekFill = wcpDayOfWeekFill.SelectedColor
 
