@@ -48,7 +48,7 @@ Partial Public Class frmOptions
     Private Sub chkBits_Changed(sender As Object, e As RoutedEventArgs) Handles chkYear.Checked, chkYear.Unchecked, chkMonth.Checked, chkMonth.Unchecked, chkDay.Checked, chkDay.Unchecked, chkHour.Checked, chkHour.Unchecked, chkMinute.Checked, chkMinute.Unchecked, chkSecond.Checked, chkSecond.Unchecked, chkFraction.Checked, chkFraction.Unchecked, txtFraction.TextChanged, chkWeek.Checked, chkWeek.Unchecked, chkDayOfWeek.Checked, chkDayOfWeek.Unchecked, chkDayOfYear.Checked, chkDayOfYear.Unchecked, cboYearBits.SelectionChanged, chkYearSnap.Checked, chkYearSnap.Unchecked, chkMonthSnap.Checked, chkMonthSnap.Unchecked, chkDaySnap.Checked, chkDaySnap.Unchecked, chkHourSnap.Checked, chkHourSnap.Unchecked, chkMinuteSnap.Checked, chkMinuteSnap.Unchecked, chkSecondSnap.Checked, chkSecondSnap.Unchecked, chkFractionSnap.Checked, chkFractionSnap.Unchecked, chkWeekSnap.Checked, chkWeekSnap.Unchecked, chkDayOfWeekSnap.Checked, chkDayOfWeekSnap.Unchecked, chkDayOfYearSnap.Checked, chkDayOfYearSnap.Unchecked
         'Both the days tab page and these events can Not fire until everything is setup.
         Dim EnableNotAll As Boolean = False
-        Dim TotalActiveBits As Integer = 0
+        Dim YearBits As Integer = 0
         OptionsChanged = True
         ' OptionsChanged is set before the guard, so changes made while loading or during a preset
         ' still mark the options as changed.
@@ -167,27 +167,26 @@ Partial Public Class frmOptions
         Options.Week = chkWeek.IsChecked
         ' Year bits are the list index plus 10, except index 0, which gives 7. For example, index
         ' 4 gives 14 and index 6 gives 16. An unchecked year gives 0.
-        If chkYear.IsChecked Then TotalActiveBits = cboYearBits.SelectedIndex + 10
+        If chkYear.IsChecked Then YearBits = cboYearBits.SelectedIndex + 10
 
-        If TotalActiveBits = 10 Then TotalActiveBits = 7
+        If YearBits = 10 Then YearBits = 7
 
-        Options.Year = TotalActiveBits   'these are value types, not reference types
+        Options.Year = YearBits   'these are value types, not reference types
         'If changing these from values to references, be sure to decouple it so that frmOptions doesnt show changes
         'immediately, but only when ok is clicked (value types make it much easier to undo a change).
 
-        TotalActiveBits = 0
-        ' This counts active fields, not bits, so the result is between 0 and 10.
-        If Options.Year > 0 Then TotalActiveBits += 1
-        If Options.Month Then TotalActiveBits += 1
-        If Options.Day Then TotalActiveBits += 1
-        If Options.Hour Then TotalActiveBits += 1
-        If Options.Minute Then TotalActiveBits += 1
-        If Options.Second Then TotalActiveBits += 1
-        If Options.Fraction > 0 Then TotalActiveBits += 1
-        If Options.Week Then TotalActiveBits += 1
-        If Options.DayOfWeek Then TotalActiveBits += 1
-        If Options.DayOfYear Then TotalActiveBits += 1
-        TotalActiveFields = TotalActiveBits
+        TotalActiveFields = 0
+        ' This counts the active fields, so the result is between 0 and 10.
+        If Options.Year > 0 Then TotalActiveFields += 1
+        If Options.Month Then TotalActiveFields += 1
+        If Options.Day Then TotalActiveFields += 1
+        If Options.Hour Then TotalActiveFields += 1
+        If Options.Minute Then TotalActiveFields += 1
+        If Options.Second Then TotalActiveFields += 1
+        If Options.Fraction > 0 Then TotalActiveFields += 1
+        If Options.Week Then TotalActiveFields += 1
+        If Options.DayOfWeek Then TotalActiveFields += 1
+        If Options.DayOfYear Then TotalActiveFields += 1
 
         ' With all 10 fields active, "active only" would give the same spacing as the full set, so
         ' the option is disabled.
@@ -385,8 +384,8 @@ Partial Public Class frmOptions
         ' is 1/11.
         Dim ndx As Integer = 11
         Dim HLSstroke As Double()
-        Dim HLSdiff As Double = 1
-        Dim StrokediffH As Double = -1 / 11
+        Dim Lightness As Double = 1
+        Dim LightnessStep As Double = -1 / 11
 
         HLS = RGBToHLS(wcpMonoBaseFill.SelectedColor.Value)
         HLSstroke = RGBToHLS(wcpMonoBaseStroke.SelectedColor.Value)
@@ -398,16 +397,16 @@ Partial Public Class frmOptions
         ' Alternate uses a bigger step so that neighbouring fields differ more. For example, with
         ' ndx = 11 the step is -(5 - 1 + 1)/11 = -5/11.
         If chkMonoAlternate.IsChecked Then
-            StrokediffH = -(ndx \ 2 - 1 + ndx Mod 2) / ndx
+            LightnessStep = -(ndx \ 2 - 1 + ndx Mod 2) / ndx
         Else
-            StrokediffH = -1 / ndx
+            LightnessStep = -1 / ndx
         End If
 
         ' Reverse starts at lightness 0 and steps upward instead of starting at 1 and stepping
         ' down.
         If chkMonoReverse.IsChecked Then
-            HLSdiff = 0
-            StrokediffH = -StrokediffH
+            Lightness = 0
+            LightnessStep = -LightnessStep
         End If
 
         ' Unused bits get alpha 0, so they are fully transparent whatever the RGB.
@@ -420,11 +419,11 @@ Partial Public Class frmOptions
         For ndx = 0 To 9
             ' The step is applied before the first field, so even the first field is one step away
             ' from the starting lightness.
-            HLSdiff = AddL(HLSdiff, StrokediffH)
-            If ApplyColours(ndx, chkMonoActiveOnly.IsChecked.Value, HLSToARGB(wcpMonoBaseFill.SelectedColor.Value.A, New Double() {HLS(0), HLSdiff, HLS(2)}), HLSToARGB(wcpMonoBaseStroke.SelectedColor.Value.A, New Double() {HLSstroke(0), HLSdiff, HLSstroke(2)})) = False Then
+            Lightness = AddL(Lightness, LightnessStep)
+            If ApplyColours(ndx, chkMonoActiveOnly.IsChecked.Value, HLSToARGB(wcpMonoBaseFill.SelectedColor.Value.A, New Double() {HLS(0), Lightness, HLS(2)}), HLSToARGB(wcpMonoBaseStroke.SelectedColor.Value.A, New Double() {HLSstroke(0), Lightness, HLSstroke(2)})) = False Then
                 ' When ApplyColours returns False the field was skipped, so the step is undone and
                 ' the next field gets the same lightness.
-                HLSdiff = AddL(HLSdiff, -StrokediffH)
+                Lightness = AddL(Lightness, -LightnessStep)
             End If
         Next
     End Sub
@@ -457,7 +456,7 @@ Partial Public Class frmOptions
         wcpUnusedFill.SelectedColor = HLSToARGB(wcpHLSBaseFill.SelectedColor.Value.A, New Double() {0, HLS(1), 0})
         wcpUnusedStroke.SelectedColor = HLSToARGB(wcpHLSBaseStroke.SelectedColor.Value.A, New Double() {0, HLSstroke(1), 0})
         'no stroke in zero
-        wcpZeroFill.SelectedColor = [Color].FromArgb(wcpHLSBaseFill.SelectedColor.Value.A, 0, 0, 0)
+        wcpZeroFill.SelectedColor = Color.FromArgb(wcpHLSBaseFill.SelectedColor.Value.A, 0, 0, 0)
 
         For ndx = 0 To 9
             ' The hue advances only for fields that ApplyColours accepted, so skipped fields do
