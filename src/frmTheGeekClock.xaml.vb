@@ -270,25 +270,25 @@ Partial Public Class MainWindow
     ''' </summary>
     Public Function CheckPositions() As String
         'Performs multiple checks for verifying the order values storage. If all checks pass, it returns it as a string
-        Dim b As Boolean = True
-        Dim Check1 As String = Format(Options.YearPosition, "") & Format(Options.MonthPosition, "") & Format(Options.DayPosition, "") & Format(Options.HourPosition, "") & Format(Options.MinutePosition, "") & Format(Options.SecondPosition, "") & Format(Options.FractionPosition, "") & Format(Options.WeekPosition, "") & Format(Options.DayOfWeekPosition, "") & Format(Options.DayOfYearPosition, "")
+        Dim Valid As Boolean = True
+        Dim Order As String = Format(Options.YearPosition, "") & Format(Options.MonthPosition, "") & Format(Options.DayPosition, "") & Format(Options.HourPosition, "") & Format(Options.MinutePosition, "") & Format(Options.SecondPosition, "") & Format(Options.FractionPosition, "") & Format(Options.WeekPosition, "") & Format(Options.DayOfWeekPosition, "") & Format(Options.DayOfYearPosition, "")
         ' A position above 9 or below 0 formats to more than one character, so this length check
         ' catches it.
-        If Len(Check1) <> 10 Then b = False
-        Dim Check2 As Integer
-        For Check2 = 1 To 10
+        If Len(Order) <> 10 Then Valid = False
+        Dim i As Integer
+        For i = 1 To 10
             ' Every character must be a digit, 48 to 57 being the codes of "0" to "9".
-            If AscW(Mid(Check1, Check2, 1)) < 48 Or AscW(Mid(Check1, Check2, 1)) > 57 Then b = False
+            If AscW(Mid(Order, i, 1)) < 48 Or AscW(Mid(Order, i, 1)) > 57 Then Valid = False
         Next
-        For Check2 = 1 To 10
-            For Check3 As Integer = Check2 + 1 To 10
+        For i = 1 To 10
+            For j As Integer = i + 1 To 10
                 ' Two fields with the same position would make the later one unreachable in
                 ' BitsValues.
-                If Mid(Check1, Check2, 1) = Mid(Check1, Check3, 1) Then b = False
+                If Mid(Order, i, 1) = Mid(Order, j, 1) Then Valid = False
             Next
         Next
-        If b Then
-            Return Check1
+        If Valid Then
+            Return Order
         Else
             Options.YearPosition = DefaultOptions.YearPosition
             Options.MonthPosition = DefaultOptions.MonthPosition
@@ -567,7 +567,7 @@ Partial Public Class MainWindow
         f.WriteLine("BackgroundG=" & Format(WindowOptions.BackgroundColour.G, ""))
         f.WriteLine("BackgroundB=" & Format(WindowOptions.BackgroundColour.B, ""))
         f.WriteLine("IconTimestamp=" & Format(WindowOptions.IconTimestamp, ""))
-        f.WriteLine("MainWindowState=" & CStr(WindowOptions.MainWindowState.ToString))
+        f.WriteLine("MainWindowState=" & WindowOptions.MainWindowState.ToString)
         ' Doubles are written in the current culture and may contain a comma. IniData turns it
         ' back into a dot on load.
         f.WriteLine("MainWindowWidth=" & Format(WindowOptions.MainWindowWidth, ""))
@@ -901,22 +901,22 @@ Partial Public Class MainWindow
     ''' <summary>
     ''' Paints the square of cell b in the BGRA32 buffer IconData. Each cell is CxFull = Fill + 2 ×
     ''' Stroke pixels on a side, and the image is 8 × CxFull pixels wide, so one pixel row takes
-    ''' Cell = CxFull × 8 × 4 bytes. With the defaults 6 and 1, cells are 8 px, the icon is 64 × 64
+    ''' Stride = CxFull × 8 × 4 bytes. With the defaults 6 and 1, cells are 8 px, the icon is 64 × 64
     ''' and a row is 256 bytes. Cell 9 starts at (1 × 8 + 0) × 256 + 1 × 8 × 4 = 2080.
     ''' </summary>
     Private Sub UpdateIconData(b As Integer, BitFill As Color, BitStroke As Color)
         'Updates the data of the icon array, calling the legacy format one too
-        Dim Cell As Integer
-        Dim CxFull, Cy As Integer
-        Dim r AS Color
+        Dim Stride As Integer
+        Dim CxFull, Offset As Integer
+        Dim r As Color
 
-        CxFull = (Options.IconFillThickness + 2 * Options.IconStrokeThickness)
-        Cell = (Options.IconFillThickness + 2 * Options.IconStrokeThickness) * 32
+        CxFull = Options.IconFillThickness + 2 * Options.IconStrokeThickness
+        Stride = CxFull * 32
         ' The row is flipped (7 - b \ 8) because the legacy blocks store their pixel rows bottom
         ' first, so the top grid row has the highest offset.
         UpdateLegacyIconData(b And 7, 7 - b \ 8, BitFill)
         For yy As Integer = 0 To CxFull - 1
-            Cy = ((b \ 8) * CxFull + yy) * Cell + (b And 7) * (CxFull) * 4
+            Offset = ((b \ 8) * CxFull + yy) * Stride + (b And 7) * CxFull * 4
             For xx As Integer = 0 To CxFull - 1
                 ' The outer Stroke pixels on every side take the stroke colour and the inner
                 ' square takes the fill. With Stroke 0 the whole cell is fill.
@@ -927,12 +927,12 @@ Partial Public Class MainWindow
                 End If
                 ' Bytes go in B, G, R, A order to match PixelFormats.Bgra32, which
                 ' BitmapSource.Create uses on this buffer.
-                IconData(Cy) = r.B
-                IconData(Cy + 1) = r.G
-                IconData(Cy + 2) = r.R
-                IconData(Cy + 3) = r.A
+                IconData(Offset) = r.B
+                IconData(Offset + 1) = r.G
+                IconData(Offset + 2) = r.R
+                IconData(Offset + 3) = r.A
 
-                Cy = Cy + 4
+                Offset = Offset + 4
             Next
         Next
     End Sub
@@ -1026,9 +1026,9 @@ Partial Public Class MainWindow
             ' the cells behind the button overlay.
             Bit(i) = New System.Windows.Shapes.Rectangle
             Bit(i).Fill = New SolidColorBrush(Color.FromArgb(255, 192, 192, 192))
-            Bit(i).SetValue(Panel.ZIndexProperty, CInt(-1))
-            Bit(i).SetValue(Grid.ColumnProperty, CInt(i And 7))
-            Bit(i).SetValue(Grid.RowProperty, CInt(i \ 8))
+            Bit(i).SetValue(Panel.ZIndexProperty, -1)
+            Bit(i).SetValue(Grid.ColumnProperty, i And 7)
+            Bit(i).SetValue(Grid.RowProperty, i \ 8)
             Bit(i).Stroke = New SolidColorBrush(Color.FromArgb(255, 192, 192, 192))
             grdTheGeekClock.Children.Add(Bit(i))
         Next
@@ -1125,11 +1125,11 @@ Partial Public Class MainWindow
     Private Sub MainWindow_MouseMove(sender As Object, e As System.Windows.Input.MouseEventArgs) Handles Me.MouseMove
         ' SizeChanged always marks the options as changed, so the flag is saved and restored here;
         ' hovering alone then causes no INI write on close.
-        Dim b As Boolean = WindowOptionsChanged
+        Dim savedWindowOptionsChanged As Boolean = WindowOptionsChanged
         ' The overlay appears while the pointer is within 42 pixels of the button row.
         If e.GetPosition(stpButtons).X > -42 And e.GetPosition(stpButtons).Y > -42 And e.GetPosition(stpButtons).X < stpButtons.RenderSize.Width + 42 And e.GetPosition(stpButtons).Y < stpButtons.RenderSize.Height + 42 Then
             MainWindow_SizeChanged(Me, Nothing)
-            WindowOptionsChanged = b
+            WindowOptionsChanged = savedWindowOptionsChanged
             stpBackground.Visibility = Windows.Visibility.Visible
         Else
             stpBackground.Visibility = Windows.Visibility.Hidden
@@ -1181,58 +1181,58 @@ Partial Public Class MainWindow
     ''' last tick, so the report matches the screen.
     ''' </summary>
     Private Sub cmdCopy_Click(sender As Object, e As Windows.RoutedEventArgs) Handles cmdCopy.Click
-        Dim t2 As String = "[" & Me.Title & "]" & vbNewLine & vbNewLine
+        Dim Report As String = "[" & Me.Title & "]" & vbNewLine & vbNewLine
         If Options.UTC Then
-            t2 &= "[ISO8601]" & vbNewLine & Format(T, "yyyy-MM-ddTHH:mm:ss.fffZ")
+            Report &= "[ISO8601]" & vbNewLine & Format(T, "yyyy-MM-ddTHH:mm:ss.fffZ")
         Else
-            t2 &= "ISO 8601: " & Format(T, "yyyy-MM-ddTHH:mm:ss.fffzzz")
+            Report &= "ISO 8601: " & Format(T, "yyyy-MM-ddTHH:mm:ss.fffzzz")
         End If
         ' Drops ":00" from a whole-hour offset, as in the tick.
-        If t2.EndsWith("00") Then t2 = Strings.Left(t2, Len(t2) - 3)
-        t2 &= vbNewLine & vbNewLine & "[Hex]" & vbNewLine
-        t2 = t2 & cmdCopyL1.Text & vbNewLine & vbNewLine
-        t2 &= "[Dec]" & vbNewLine
+        If Report.EndsWith("00") Then Report = Strings.Left(Report, Len(Report) - 3)
+        Report &= vbNewLine & vbNewLine & "[Hex]" & vbNewLine
+        Report = Report & cmdCopyL1.Text & vbNewLine & vbNewLine
+        Report &= "[Dec]" & vbNewLine
         ' Twenty digit places cover the largest UInt64, and shorter values are zero-padded.
-        t2 = t2 & "UInt64: " & Format(N, "00,000,000,000,000,000,000") & vbNewLine
+        Report = Report & "UInt64: " & Format(N, "00,000,000,000,000,000,000") & vbNewLine
         ' The high and low 32-bit halves of N.
-        t2 = t2 & "UInt32: " & Format(N \ 4294967296UL, "0,000,000,000") & vbNewLine & "        " & Format(N And 4294967295UL, "0,000,000,000") & vbNewLine
+        Report = Report & "UInt32: " & Format(N \ 4294967296UL, "0,000,000,000") & vbNewLine & "        " & Format(N And 4294967295UL, "0,000,000,000") & vbNewLine
         ' Byte pairs read big-endian, TByte(0) being the high byte of the first pair.
-        t2 = t2 & "UInt16: " & Format(256 * CInt(TByte(0)) + TByte(1), "00,000") & vbNewLine & "        " & Format(256 * CInt(TByte(2)) + TByte(3), "00,000") & vbNewLine & "        " & Format(256 * CInt(TByte(4)) + TByte(5), "00,000") & vbNewLine & "        " & Format(256 * CInt(TByte(6)) + TByte(7), "00,000") & vbNewLine
-        t2 &= "  Byte: "
+        Report = Report & "UInt16: " & Format(256 * CInt(TByte(0)) + TByte(1), "00,000") & vbNewLine & "        " & Format(256 * CInt(TByte(2)) + TByte(3), "00,000") & vbNewLine & "        " & Format(256 * CInt(TByte(4)) + TByte(5), "00,000") & vbNewLine & "        " & Format(256 * CInt(TByte(6)) + TByte(7), "00,000") & vbNewLine
+        Report &= "  Byte: "
         For i As Integer = 0 To 7
-            t2 = t2 & Format(TByte(i), "000") & " "
+            Report = Report & Format(TByte(i), "000") & " "
         Next
-        t2 = Trim(t2) & vbNewLine & vbNewLine
-        t2 &= "[Bin]" & vbNewLine
+        Report = Trim(Report) & vbNewLine & vbNewLine
+        Report &= "[Bin]" & vbNewLine
         For j As Integer = 0 To 7
             For i As Integer = 7 To 0 Step -1
                 ' Most significant bit first, so each line matches one grid row.
-                t2 &= Format((TByte(j) And CInt(2 ^ i)) \ CInt(2 ^ i))
+                Report &= Format((TByte(j) And CInt(2 ^ i)) \ CInt(2 ^ i))
             Next
-            t2 &= vbNewLine
+            Report &= vbNewLine
         Next
-        t2 &= vbNewLine & "[Bitmap]" & vbNewLine
+        Report &= vbNewLine & "[Bitmap]" & vbNewLine
         For j As Integer = 0 To 7
             ' Only the first 64 legend characters are shown, even when the groups need more.
-            t2 = t2 & Mid(BitMapLegend, 1 + j * 8, 8) & vbNewLine
+            Report = Report & Mid(BitMapLegend, 1 + j * 8, 8) & vbNewLine
         Next
 
-        t2 &= vbNewLine & "[Legend]" & vbNewLine
-        t2 &= "Y:Year" & vbNewLine
-        t2 &= "M:Month" & vbNewLine
-        t2 &= "D:Day" & vbNewLine
-        t2 &= "p:AM/PM" & vbNewLine
-        t2 &= "h:Hour" & vbNewLine
-        t2 &= "m:Minute" & vbNewLine
-        t2 &= "s:Second" & vbNewLine
-        t2 &= "f:Fraction" & vbNewLine
-        t2 &= "W:Week" & vbNewLine
-        t2 &= "w:DayOfWeek" & vbNewLine
-        t2 &= "y:DayOfYear" & vbNewLine
-        t2 &= "U:Unused" & vbNewLine
+        Report &= vbNewLine & "[Legend]" & vbNewLine
+        Report &= "Y:Year" & vbNewLine
+        Report &= "M:Month" & vbNewLine
+        Report &= "D:Day" & vbNewLine
+        Report &= "p:AM/PM" & vbNewLine
+        Report &= "h:Hour" & vbNewLine
+        Report &= "m:Minute" & vbNewLine
+        Report &= "s:Second" & vbNewLine
+        Report &= "f:Fraction" & vbNewLine
+        Report &= "W:Week" & vbNewLine
+        Report &= "w:DayOfWeek" & vbNewLine
+        Report &= "y:DayOfYear" & vbNewLine
+        Report &= "U:Unused" & vbNewLine
 
         Try
-            Clipboard.SetText(t2)
+            Clipboard.SetText(Report)
         Catch ex As Exception 'If the clipboard is occupied by another program, the app could be blocked
             ' Clipboard.SetText throws while another program holds the clipboard; a beep replaces
             ' the error.
@@ -1264,23 +1264,23 @@ Partial Public Class MainWindow
     Private Sub cmdSaveIcon_Click(sender As Object, e As System.Windows.RoutedEventArgs) Handles cmdSaveIcon.Click
         Dim bs As BitmapSource = BitmapSource.Create(8 * (Options.IconFillThickness + 2 * Options.IconStrokeThickness), 8 * (Options.IconFillThickness + 2 * Options.IconStrokeThickness), 96, 96, PixelFormats.Bgra32, Nothing, IconData, (Options.IconFillThickness + 2 * Options.IconStrokeThickness) * 32)
 
-        Dim IPmod As String = IconPath
+        Dim SavePath As String = IconPath
         If WindowOptions.IconTimestamp Then
             If Options.UTC Then
                 ' Dots replace colons because ":" is not allowed in Windows file names.
-                IPmod = Format(T, "yyyy-MM-ddTHH.mm.ss.fffZ")
+                SavePath = Format(T, "yyyy-MM-ddTHH.mm.ss.fffZ")
             Else
-                IPmod = Format(T, "yyyy-MM-ddTHH.mm.ss.fffzzz")
+                SavePath = Format(T, "yyyy-MM-ddTHH.mm.ss.fffzzz")
             End If
-            If IPmod.EndsWith("00") Then IPmod = Strings.Left(IPmod, Len(IPmod) - 3)
-            IPmod = IPmod.Replace(":", ".")
+            If SavePath.EndsWith("00") Then SavePath = Strings.Left(SavePath, Len(SavePath) - 3)
+            SavePath = SavePath.Replace(":", ".")
             ' IconPath always ends in ".png", since ContentRendered adds it, so the last four
             ' characters are dropped and the timestamp is inserted before the extension.
-            IPmod = Strings.Left(IconPath, Len(IconPath) - 4) & " [" & IPmod & "].png"
+            SavePath = Strings.Left(IconPath, Len(IconPath) - 4) & " [" & SavePath & "].png"
         End If
 
         ' FileMode.Create overwrites an existing file of the same name.
-        Using stream As New IO.FileStream(IPmod, IO.FileMode.Create)
+        Using stream As New IO.FileStream(SavePath, IO.FileMode.Create)
             Dim encoder As New PngBitmapEncoder()
             encoder.Frames.Add(BitmapFrame.Create(bs))
             encoder.Save(stream)
